@@ -111,15 +111,15 @@ Module ARUSBTMC
     End Function
 
     <DllImport("mpusbapi.dll", EntryPoint:="_MPUSBRead", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function _MPUSBRead(ByVal handle As Integer, ByVal pData As Integer, ByVal dwLen As Integer, ByRef pLength As Integer, ByVal dwMilliseconds As Integer) As Integer
+    Public Function _MPUSBRead(ByVal handle As Integer, ByVal pData As IntPtr, ByVal dwLen As Integer, ByVal pLength As IntPtr, ByVal dwMilliseconds As Integer) As Integer
     End Function
 
     <DllImport("mpusbapi.dll", EntryPoint:="_MPUSBWrite", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function _MPUSBWrite(ByVal handle As Integer, ByVal pData As Integer, ByVal dwLen As Integer, ByRef pLength As Integer, ByVal dwMilliseconds As Integer) As Integer
+    Public Function _MPUSBWrite(ByVal handle As Integer, ByVal pData As IntPtr, ByVal dwLen As Integer, ByVal pLength As IntPtr, ByVal dwMilliseconds As Integer) As Integer
     End Function
 
     <DllImport("mpusbapi.dll", EntryPoint:="_MPUSBReadInt", CallingConvention:=CallingConvention.Cdecl)>
-    Public Function _MPUSBReadInt(ByVal handle As Integer, ByVal pData As Integer, ByVal dwLen As Integer, ByRef pLength As Integer, ByVal dwMilliseconds As Integer) As Integer
+    Public Function _MPUSBReadInt(ByVal handle As Integer, ByVal pData As IntPtr, ByVal dwLen As Integer, ByVal pLength As IntPtr, ByVal dwMilliseconds As Integer) As Integer
     End Function
 
     ' ***************************************************************
@@ -591,9 +591,9 @@ local_error:
 
     ''' <summary>
     ''' Pins the object so the garbage collector cannot move it during the native call, and returns
-    ''' its address. ToInt32 only succeeds while the address fits in 32 bits.
+    ''' its address as an IntPtr, which holds a 64-bit address whole.
     ''' </summary>
-    Public Function VarPtr(ByVal o As Object) As Integer
-        Return GCHandle.Alloc(o, GCHandleType.Pinned).AddrOfPinnedObject.ToInt32
+    Public Function VarPtr(ByVal o As Object) As IntPtr
+        Return GCHandle.Alloc(o, GCHandleType.Pinned).AddrOfPinnedObject
     End Function
 End Module

@@ -10,7 +10,9 @@ Public Class ConnWindow
     End Sub
 
     Private Sub Connect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Connect.Click
-        ' Dispose closes the dialog. This handler makes no USB calls itself.
+        ' Close ends the dialog and enables the main window again, then Dispose frees it. This
+        ' handler makes no USB calls itself.
+        Me.Close()
         Me.Dispose()
     End Sub
 

@@ -63,6 +63,8 @@ Public Class Edit_New
 
     Sub my_close()
         refresh_main()
+        ' Close ends the dialog and enables the main window again, then Dispose frees it.
+        Me.Close()
         Call Me.Dispose()
     End Sub
 

@@ -735,13 +735,13 @@ errorhdlr:
             filenameext = Mid(CalfacPC.Text, 1, extensionlength - 1)
 
             ' If a device entry has the same serial, the user chooses overwrite or cancel, and
-            ' overwrite takes position j + 1 as the slot.
-            Do While (tabletowrite = "") And (j < TableLimit) And (j < CalFacFM.Items.Count() - 1)
+            ' overwrite takes position j + 1 as the slot. tablelist entry j + 1 is slot j + 1.
+            Do While (tabletowrite = "") And (j < TableLimit)
 
 
-                If CalFacFM.Items.Item(j) <> "" Then
-                    sernum = InStr(1, CalFacFM.Items.Item(j), " ")
-                    avail2 = Mid(CalFacFM.Items.Item(j), 1, sernum - 1)
+                If tablelist.Items.Item(j + 1) <> "" Then
+                    sernum = InStr(1, tablelist.Items.Item(j + 1), " ")
+                    avail2 = Mid(tablelist.Items.Item(j + 1), 1, sernum - 1)
                     If filenameext = avail2 Then
 
                         If MsgBox("Table Exists, Overwrite?", MsgBoxStyle.YesNo, "Warning") = MsgBoxResult.No Then
