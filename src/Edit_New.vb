@@ -715,7 +715,7 @@ Z2:
                 While cycles <> lastline
                     cycles = 0
                     For cnt = 1 To lastline
-                        If CLng(Table1.Rows(cnt).Cells(0).Value) < CLng(Table1.Rows(cnt - 1).Cells(0).Value) Then
+                        If CSng(Table1.Rows(cnt).Cells(0).Value) < CSng(Table1.Rows(cnt - 1).Cells(0).Value) Then
                             temp(0) = CSng(Table1.Rows(cnt).Cells(0).Value)
                             temp(1) = CSng(Table1.Rows(cnt).Cells(1).Value)
                             ' Y and Z move only in X Y Z mode. A composite row moves just its

@@ -5,7 +5,7 @@
 Module Ui
     ''' <summary>The table folder that Main keeps (PCstorage in Main_Load).</summary>
     Public ReadOnly Folder As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/ValbeLia/Cal_Fac_Tables/"
-    ''' <summary>Part of a message, and the button to press for it. Others get OK, else Cancel.</summary>
+    ''' <summary>Part of a message, and the button to press for it. Others get OK, else Cancel, else No.</summary>
     Public Answers As Dictionary(Of String, String)
     ''' <summary>The text of every message box shown.</summary>
     Public Seen As List(Of String)
@@ -13,6 +13,9 @@ Module Ui
     Public FileToGive As String
     ''' <summary>What the user does in a window the job opens, other than a message box or dialog.</summary>
     Public OnForm As Action(Of Form)
+    Private Failure As Exception
+    ''' <summary>When the windows still open are closed, so that a test that hangs ends.</summary>
+    Private Deadline As Date
     Private Handled As List(Of Object)
     Private WithEvents Watcher As Timer
 
@@ -36,6 +39,8 @@ Module Ui
         Handled = New List(Of Object)
         FileToGive = Nothing
         OnForm = Nothing
+        Failure = Nothing
+        Deadline = Now.AddSeconds(90)
         Watcher = New Timer With {.Interval = 50, .Enabled = True}
     End Sub
 
@@ -44,6 +49,7 @@ Module Ui
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
             f.Dispose()
         Next
+        If Failure IsNot Nothing Then Throw New Exception("In a window: " & Failure.Message, Failure)
     End Sub
 
     ''' <summary>Starts the program: Main, its connection dialog's Connect, and the lists.</summary>
@@ -104,9 +110,24 @@ Module Ui
         f.BeginInvoke(New MethodInvoker(AddressOf b.PerformClick))
     End Sub
 
+    ''' <summary>What the user does in the window, run from the message loop, so that the windows
+    ''' it opens are answered in turn. A failed step closes the window and fails the test.</summary>
+    Private Sub Act(f As Form)
+        Try
+            OnForm(f)
+        Catch ex As Exception
+            Failure = ex
+            f.Close()
+        End Try
+    End Sub
+
     Private Sub Watcher_Tick(sender As Object, e As EventArgs) Handles Watcher.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-            If Not f.Visible Or Handled.Contains(f) Or TypeOf f Is Table_Loader.Main Then Continue For
+            If Now > Deadline Then
+                Failure = New TimeoutException("Seen: " & String.Join(" | ", Seen))
+                f.Close()
+            End If
+            If Not f.Visible Or Handled.Contains(f) Or TypeOf f Is Table_Loader.Main Or (f.GetType().Assembly Is GetType(Table_Loader.Main).Assembly And Not f.Enabled) Then Continue For
             Handled.Add(f)
             Select Case f.GetType().Name
                 Case "MessageBoxForm"
@@ -114,7 +135,7 @@ Module Ui
                     Seen.Add(text)
                     Dim reply As String = Answers.Where(Function(a) text.Contains(a.Key)).Select(Function(a) a.Value).FirstOrDefault()
                     Dim buttons = CType(Field(f, "buttons"), Button()).Where(Function(b) b IsNot Nothing)
-                    Dim button = If(buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = reply), If(buttons.FirstOrDefault(Function(b) b.Text = "OK"), buttons.First(Function(b) b.Text = "Cancel")))
+                    Dim button = If(buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = reply), If(buttons.FirstOrDefault(Function(b) b.Text = "OK"), If(buttons.FirstOrDefault(Function(b) b.Text = "Cancel"), buttons.Last())))
                     Click(f, button)
                 Case "DialogForm"
                     Dim dialog As Object = Field(f, "owner")
@@ -123,7 +144,7 @@ Module Ui
                 Case "ConnWindow"
                     Click(f, CType(f, Table_Loader.ConnWindow).Connect)
                 Case Else
-                    If OnForm IsNot Nothing Then OnForm(f)
+                    If OnForm IsNot Nothing Then f.BeginInvoke(New MethodInvoker(Sub() Act(f)))
             End Select
         Next
     End Sub
