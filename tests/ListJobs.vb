@@ -38,4 +38,32 @@ Public Class ListJobs
         m.AboutToolStripMenuItem.PerformClick()
         Assert.Equal("Version 2.80", version)
     End Sub
+
+    <Fact>
+    Sub ContextHelpOpensTheHelpFile()
+        Dim browser As String = Path.GetTempPath() & "TableLoaderBrowser/"
+        Directory.CreateDirectory(browser)
+        File.WriteAllText(browser & "IExplore.exe", "#!/bin/sh" & vbLf & "echo ""$*"" > """ & browser & "opened""" & vbLf)
+        Shell("chmod +x """ & browser & "IExplore.exe""", AppWinStyle.Hide, True)
+        File.Delete(browser & "opened")
+        Dim searched As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", browser & ":" & searched)
+        Try
+            Connect().ContextHelpToolStripMenuItem.PerformClick()
+            Pump(Function() File.Exists(browser & "opened") AndAlso File.ReadAllText(browser & "opened") <> "")
+        Finally
+            Environment.SetEnvironmentVariable("PATH", searched)
+        End Try
+        Dim opened As String = File.ReadAllText(browser & "opened").TrimEnd()
+        Assert.EndsWith("/Table Loader Help.mht", opened)
+        Assert.Contains("<title>Table Loader Help</title>", File.ReadAllText(opened))
+    End Sub
+
+    <Fact>
+    Sub ExitClosesTheProgram()
+        Dim m = Connect()
+        m.ExitToolStripMenuItem.PerformClick()
+        Assert.True(m.IsDisposed)
+        Assert.Empty(Application.OpenForms)
+    End Sub
 End Class
