@@ -1,14 +1,6 @@
 ''' <summary>The jobs that reach the device: connect, list, copy both ways, remove.</summary>
 Public Class DeviceJobs
-    Implements IDisposable
-
-    Sub New()
-        Ui.Start()
-    End Sub
-
-    Sub Dispose() Implements IDisposable.Dispose
-        Ui.Finish()
-    End Sub
+    Inherits JobTest
 
     <Theory>
     <InlineData("MAKER,FM7004A,REV1.00", 6, "REV1.00", "")>

@@ -2,15 +2,7 @@
 
 ''' <summary>The main window's start and its list of available tables.</summary>
 Public Class ListJobs
-    Implements IDisposable
-
-    Sub New()
-        Ui.Start()
-    End Sub
-
-    Sub Dispose() Implements IDisposable.Dispose
-        Ui.Finish()
-    End Sub
+    Inherits JobTest
 
     <Fact>
     Sub AvailableTablesShowSerialDatesAndFileErrors()

@@ -1,20 +1,15 @@
 ''' <summary>The jobs on the PC's tables: create, import, add, view and remove.</summary>
 Public Class PcJobs
-    Implements IDisposable
+    Inherits JobTest
 
     Private ReadOnly Saved As String = Path.GetTempPath() & "TableLoaderSaved.txt"
 
     Sub New()
-        Ui.Start()
         File.Delete(Saved)
     End Sub
 
-    Sub Dispose() Implements IDisposable.Dispose
-        Ui.Finish()
-    End Sub
-
     ''' <summary>Fills the editor: model, serial, date, then rows of frequency and multipliers, as
-    ''' the user types them, separated by spaces.</summary>
+    ''' separated by spaces, held as the grid holds typed numbers.</summary>
     Private Shared Sub Fill(e As Table_Loader.Edit_New, serial As String, calDate As String, ParamArray rows() As String)
         e.model.Text = "FM7004A"
         e.serial.Text = serial

@@ -149,3 +149,17 @@ Module Ui
         Next
     End Sub
 End Module
+
+''' <summary>Each test starts with one FM7004A with every slot empty and an empty table folder,
+''' and ends with its windows closed.</summary>
+Public MustInherit Class JobTest
+    Implements IDisposable
+
+    Sub New()
+        Ui.Start()
+    End Sub
+
+    Sub Dispose() Implements IDisposable.Dispose
+        Ui.Finish()
+    End Sub
+End Class
