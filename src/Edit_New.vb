@@ -432,7 +432,8 @@ Public Class Edit_New
             SaveAsToolStripMenuItem.Enabled = True
         Else
             ' A cancelled open dialog disposes the whole form. This also happens when Import is
-            ' chosen from the Edit menu in New mode.
+            ' chosen from the Edit menu in New mode. Close first enables the main window again.
+            Me.Close()
             Call Me.Dispose()
         End If
         Exit Sub

@@ -17,6 +17,16 @@ Public Class ListJobs
     End Sub
 
     <Fact>
+    Sub AnUnreadableTableIsDeletedAndTheListRebuilt()
+        File.WriteAllText(Folder & "CF_000001_010120.txt", "")
+        WriteTable("CF_123456_030721.txt", "123456", "03/07/21", "FREQ X Y Z", "100 1.50 1.20 1.00", "200 1.10 1.00 0.90")
+        Dim m = Connect()
+        Assert.Equal({"Invalid File Format"}, Seen)
+        Assert.False(File.Exists(Folder & "CF_000001_010120.txt"))
+        Assert.StartsWith("123456   -    03/07/21", Assert.Single(m.CalfacPC.Items))
+    End Sub
+
+    <Fact>
     Sub AboutShowsTheVersion()
         Dim version As String = Nothing
         OnForm = Sub(f)

@@ -72,23 +72,33 @@ Public Class PcJobs
         Assert.EndsWith("2	1.00	" & vbCrLf, File.ReadAllText(listed))
     End Sub
 
-    <Fact>
-    Sub ImportFillsTheEditorWithTodaysDateAndClearEmptiesIt()
+    <Theory>
+    <InlineData("FREQ X Y Z", "100 1.50 1.20 1.00", "200 0.90 1.10 2.25", "X|100	1.50	1.20	1.00|200	0.90	1.10	2.25")>
+    <InlineData("FREQ C", "100 1.50", "200 0.90", "C|100	1.50	1.50	1.50|200	0.90	0.90	0.90")>
+    Sub ImportFillsTheEditorWithTodaysDateAndClearEmptiesIt(header As String, first As String, second As String, table As String)
         Dim m = Connect()
-        FileToGive = WriteTable("CF_000042_030721.txt", "000042", "03/07/21", "FREQ X Y Z", "100 1.50 1.20 1.00", "200 0.90 1.10 2.25")
+        FileToGive = WriteTable("CF_000042_030721.txt", "000042", "03/07/21", header, first, second)
         Dim imported As String = "", cleared As String = "", calDate As String = ""
         InEditor(m.CreateNewCorrectionFactorTableToolStripMenuItem,
                  Sub(e)
                      e.ImportExistingCalibrationTableToolStripMenuItem.PerformClick()
-                     imported = Grid(e)
+                     imported = e.tablex.HeaderText & "|" & Grid(e)
                      calDate = e.caldate0.Text & "/" & e.caldate1.Text & "/" & e.caldate2.Text
                      e.ClearAllDataFieldsToolStripMenuItem.PerformClick()
                      cleared = Grid(e) & e.serial.Text
                      e.CancelCloseToolStripMenuItem.PerformClick()
                  End Sub)
-        Assert.Equal("100	1.50	1.20	1.00|200	0.90	1.10	2.25", imported)
+        Assert.Equal(table, imported)
         Assert.Equal(Format(Today, "MM/dd/yy"), calDate)
         Assert.Equal("", cleared)
+    End Sub
+
+    <Fact>
+    Sub CancelledImportClosesTheEditor()
+        Dim m = Connect()
+        InEditor(m.CreateNewCorrectionFactorTableToolStripMenuItem, Sub(e) e.ImportExistingCalibrationTableToolStripMenuItem.PerformClick())
+        Assert.True(m.Enabled)
+        Assert.Equal({m}, Application.OpenForms.Cast(Of Form))
     End Sub
 
     <Theory>
