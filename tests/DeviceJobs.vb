@@ -45,16 +45,14 @@ Public Class DeviceJobs
 
     ''' <summary>Selects the PC table at index, presses Copy >> and waits for the lists.</summary>
     Private Sub Upload(m As Table_Loader.Main, index As Integer)
-        m.CalfacPC.SelectedIndex = index
-        ClickOn(m.CalfacPC)
+        ClickRow(m.CalfacPC, index)
         m.PC_FMcopy.PerformClick()
         Idle()
     End Sub
 
     ''' <summary>Selects the device table at index, presses &lt;&lt; Copy and waits for the lists.</summary>
     Private Sub Download(m As Table_Loader.Main, index As Integer)
-        m.CalFacFM.SelectedIndex = index
-        ClickOn(m.CalFacFM)
+        ClickRow(m.CalFacFM, index)
         m.FM_PCcopy.PerformClick()
         Idle()
     End Sub
@@ -123,8 +121,7 @@ Public Class DeviceJobs
         m.refreshFM.PerformClick()
         Answers("Delete This Table?") = "Yes"
         Answers("Remove ALL Tables?") = "Yes"
-        m.CalFacFM.SelectedIndex = 1
-        ClickOn(m.CalFacFM)
+        ClickRow(m.CalFacFM, 1)
         m.removeFM.PerformClick()
         Idle()
         Assert.Equal({"", "000001  -  01/01/20", "", "000003  -  01/01/20", "", "", ""}, m.tablelist.Items.Cast(Of String))

@@ -179,8 +179,7 @@ Public Class PcJobs
                      shown = e.Text & "|" & e.serial.Text & "|" & e.caldate0.Text & e.caldate1.Text & e.caldate2.Text & "|" & e.Table1.Enabled & "|" & Grid(e)
                      e.Closeform.PerformClick()
                  End Sub
-        m.CalfacPC.SelectedIndex = 1
-        ClickOn(m.CalfacPC)
+        ClickRow(m.CalfacPC, 1)
         ClickOn(m.CalfacPC, "OnDoubleClick")
         Assert.Equal("View|000042|030721|False|100	1.50	1.20	1.00|200	0.90	1.10	2.25", shown)
     End Sub
@@ -194,8 +193,7 @@ Public Class PcJobs
         WriteTable("CF_000042_030721.txt", "000042", "03/07/21", "FREQ C", "1 1.00", "2 1.00")
         Dim m = Connect()
         Answers(question) = "Yes"
-        m.CalfacPC.SelectedIndex = 1
-        ClickOn(m.CalfacPC)
+        ClickRow(m.CalfacPC, 1)
         Select Case control
             Case "RemovePC" : m.RemovePC.PerformClick()
             Case "RemoveAllPC" : m.RemoveAllPC.PerformClick()

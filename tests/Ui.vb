@@ -75,6 +75,12 @@ Module Ui
         GetType(Control).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>A click on a row of a list, which selects it.</summary>
+    Sub ClickRow(list As ListBox, index As Integer)
+        list.SelectedIndex = index
+        ClickOn(list)
+    End Sub
+
     ''' <summary>Waits until the main window's timer chain has run to its end.</summary>
     Sub Idle()
         Dim m As Table_Loader.Main = App.Main
