@@ -43,9 +43,10 @@ Public Class Edit_New
         my_clear()
 
         ' The form caption is the mode: "New", "Add File" or "View". Callers must set Me.Text to
-        ' one of these before showing the form. Only "Add File" and "View" load a file at start.
+        ' one of these before showing the form. Only "Add File" and "View" load a file at start,
+        ' once the dialog is up, since Import may close and dispose the form.
         If Me.Text = "Add File" Or Me.Text = "View" Then
-            Import()
+            Me.BeginInvoke(New MethodInvoker(AddressOf Import))
         End If
     End Sub
 

@@ -872,6 +872,9 @@ errorhdlr:
                 FileClose(1)
             Else
                 ' Any other header ends the upload before anything is sent.
+                FileClose(1)
+                ToolStripStatusLabel1.Text = "Please Wait..."
+                Timer9.Enabled = True
                 Exit Sub
             End If
             ' Packs 30 rows into five packets of six rows. Each row is freq, X, Y and z as
@@ -952,6 +955,8 @@ errorhdlr:
 errrhdlr:
             FileClose(1)
             MsgBox("Invalid File Format", MsgBoxStyle.Critical, "File Error")
+            ToolStripStatusLabel1.Text = "Please Wait..."
+            Timer9.Enabled = True
         Else
             my_disconnect()
         End If

@@ -104,6 +104,20 @@ Public Class DeviceJobs
         Assert.Equal(Enumerable.Range(0, 7).Select(Function(i) If(i = slot, "123456  -  03/07/21", "")), m.tablelist.Items.Cast(Of String))
     End Sub
 
+    <Theory>
+    <InlineData("FREQ X Y", "100 1.50 1.20", "")>
+    <InlineData("FREQ X Y Z", "100 abc 1.20 1.00", "Invalid File Format")>
+    Sub CopyOfAnUnreadableTableGivesTheControlsBack(header As String, row As String, message As String)
+        WriteTable("CF_000001_010120.txt", "000001", "01/01/20", header, row)
+        WriteTable("CF_123456_030721.txt", "123456", "03/07/21", "FREQ X Y Z", "100 1.50 1.20 1.00", "200 1.10 1.00 0.90")
+        Dim m = Connect()
+        Upload(m, 0)
+        Assert.All({m.CalfacPC, m.CalFacFM, m.add, m.RemoveAllPC, m.refreshFM, m.RemoveAll}, Sub(c) Assert.True(c.Enabled, c.Name))
+        Assert.True(m.CreateNewCorrectionFactorTableToolStripMenuItem.Enabled And m.DeleteAllAvailableCorrectionFactorTablesToolStripMenuItem.Enabled)
+        Upload(m, 1)
+        Assert.Equal(If(message = "", {}, {message}).Append("Download Complete!"), Seen)
+    End Sub
+
     <Fact>
     Sub CopyToAFullDeviceIsRefused()
         WriteTable("CF_123456_030721.txt", "123456", "03/07/21", "FREQ X Y Z", "100 1.50 1.20 1.00", "200 1.10 1.00 0.90")

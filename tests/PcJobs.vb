@@ -102,6 +102,31 @@ Public Class PcJobs
     End Sub
 
     <Theory>
+    <InlineData("add", Nothing, "")>
+    <InlineData("add", "100 abc 1.00 1.00", "Invalid Data Format! Cannot Open file")>
+    <InlineData("view", "100 abc 1.00 1.00", "Invalid Data Format! Cannot Open file")>
+    Sub AnEditorThatCannotOpenItsFileClosesAndTheNextOneIsNew(opener As String, row As String, message As String)
+        If row IsNot Nothing Then FileToGive = WriteTable("CF_424242_010226.txt", "424242", "01/02/26", "FREQ X Y Z", row)
+        Dim m = Connect()
+        If opener = "add" Then
+            m.add.PerformClick()
+        Else
+            ClickRow(m.CalfacPC, 0)
+            ClickOn(m.CalfacPC, "OnDoubleClick")
+        End If
+        Idle()
+        Assert.True(m.Enabled)
+        Assert.Equal(If(message = "", {}, {message}), Seen)
+        Dim fields As String = ""
+        InEditor(m.CreateNewCorrectionFactorTableToolStripMenuItem,
+                 Sub(e)
+                     fields = e.Text & String.Concat({e.Table1, e.model, e.serial, e.caldate0, e.caldate1, e.caldate2}.Select(Function(c) "|" & c.Enabled))
+                     e.CancelCloseToolStripMenuItem.PerformClick()
+                 End Sub)
+        Assert.Equal("New|True|True|True|True|True|True", fields)
+    End Sub
+
+    <Theory>
     <InlineData("serial", "12a", "")>
     <InlineData("serial", "42", "000042")>
     <InlineData("serial", "12345678", "345678")>
