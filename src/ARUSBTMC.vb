@@ -158,6 +158,7 @@ Module ARUSBTMC
     Public dwSize As Integer                                ' buffer size
     Public dwBytesTransferred As Integer
     Public pLength As Integer
+    Dim pinned As New List(Of GCHandle)                     ' pins held by VarPtr
     Public dwReserved As Integer                            ' reserved
     Public Debug_Display As Boolean                         ' debug flag
 
@@ -282,8 +283,8 @@ local_error:
     End Function
 
     ''' <summary>
-    ''' Opens the same endpoint string once per direction on the first device. Returns True whenever
-    ''' no runtime error occurs, so an open that returns -1 shows up only in the handle value.
+    ''' Opens the same endpoint string once per direction on the first device. Returns True only when
+    ''' neither open returns -1 and no runtime error occurs.
     ''' </summary>
     Public Function Get_Handles() As Boolean
 
@@ -303,7 +304,7 @@ local_error:
             End If
         End If
 
-        Return True
+        Return handle_write <> -1 And handle_read <> -1
 
 local_error:
         MsgBox("Get Handles Error!", MsgBoxStyle.Critical, "Error")
@@ -395,8 +396,8 @@ local_error:
             mytag = 1
         End If
 
-        ' Find out if we need padding at the end and add it
-        padding = Len(data) Mod 4
+        ' Find out if we need padding at the end and add it, up to a multiple of 4 bytes
+        padding = (4 - Len(data) Mod 4) Mod 4
         data = preamble & data
         For i_counter = 1 To padding
             data = data & Chr(0)
@@ -410,7 +411,9 @@ local_error:
             pBuffer(i_counter) = AscW(Mid(data, i_counter + 1, 1))
         Next i_counter
 
-        Return _MPUSBWrite(handle_write, VarPtr(pBuffer), dwSize, VarPtr(pLength), TRANSFER_TIMEOUT)
+        USBTMC_Write = _MPUSBWrite(handle_write, VarPtr(pBuffer), dwSize, VarPtr(pLength), TRANSFER_TIMEOUT)
+        Unpin()
+        Return USBTMC_Write
 
 local_error:
         MsgBox("USB Write Error!", MsgBoxStyle.Critical, "Error")
@@ -427,6 +430,7 @@ local_error:
         ReDim pBuffer(MAXTRANSFER - 1)
         dwSize = MAXTRANSFER
         return_val = _MPUSBRead(handle_read, VarPtr(pBuffer), dwSize, VarPtr(pLength), TRANSFER_TIMEOUT)
+        Unpin()
         Dim ii As Integer
         ' pBuffer(4) is the low byte of the reply's transfer size. With a size of 5 this copies
         ' bytes 12..16 and skips the header.
@@ -446,7 +450,7 @@ local_error:
     Public Function Send(ByVal tx_data As String) As Boolean
         Dim temp As Boolean
         temp = False
-        If USBTMC_Write(tx_data, False) <> -1 Then
+        If USBTMC_Write(tx_data, False) > 0 Then
             temp = True
         Else
             Return temp
@@ -456,14 +460,14 @@ local_error:
 
     ''' <summary>
     ''' A USBTMC reply takes two steps: a request message (MsgID 2) and then a bulk-in read. Either
-    ''' step returning -1 gives False.
+    ''' step failing, with 0 from the driver or -1 from an error, gives False.
     ''' </summary>
     Public Function Receive(ByRef rx_data As String) As Boolean
         Dim temp As Boolean
         temp = False
-        If USBTMC_Write("", True) <> -1 Then
+        If USBTMC_Write("", True) > 0 Then
             Delay(0.005)
-            If USBTMC_Read(rx_data) <> -1 Then
+            If USBTMC_Read(rx_data) > 0 Then
                 temp = True
             Else
                 Return temp
@@ -498,19 +502,19 @@ local_error:
         modl = ""
         firmId = ""
         i = 1
-        Do While i < Len(rx_data) And Mid(rx_data, i, 1) <> ","
+        Do While i <= Len(rx_data) And Mid(rx_data, i, 1) <> ","
             manfId = manfId & Mid(rx_data, i, 1)
             i += 1
         Loop
         i += 1
 
-        Do While i < Len(rx_data) And Mid(rx_data, i, 1) <> ","
+        Do While i <= Len(rx_data) And Mid(rx_data, i, 1) <> ","
             modl = modl & Mid(rx_data, i, 1)
             i += 1
         Loop
         i += 1
 
-        Do While i < Len(rx_data) And (Mid(rx_data, i, 1) <> "," And Mid(rx_data, i, 1) <> Chr(&HA))
+        Do While i <= Len(rx_data) And (Mid(rx_data, i, 1) <> "," And Mid(rx_data, i, 1) <> Chr(&HA))
             firmId = firmId & Mid(rx_data, i, 1)
             i += 1
         Loop
@@ -591,9 +595,19 @@ local_error:
 
     ''' <summary>
     ''' Pins the object so the garbage collector cannot move it during the native call, and returns
-    ''' its address as an IntPtr, which holds a 64-bit address whole.
+    ''' its address as an IntPtr, which holds a 64-bit address whole. The pin is kept in pinned until
+    ''' Unpin frees it once the call has returned.
     ''' </summary>
     Public Function VarPtr(ByVal o As Object) As IntPtr
-        Return GCHandle.Alloc(o, GCHandleType.Pinned).AddrOfPinnedObject
+        Dim h As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
+        pinned.Add(h)
+        Return h.AddrOfPinnedObject
     End Function
+
+    Private Sub Unpin()
+        For Each h As GCHandle In pinned
+            h.Free()
+        Next
+        pinned.Clear()
+    End Sub
 End Module

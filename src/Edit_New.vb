@@ -252,7 +252,9 @@ Public Class Edit_New
             SaveAsToolStripMenuItem.Visible = False
             StandardView.Visible = False
             Composite.Visible = False
-            ' View mode opens the file selected in the main window's list, with no dialog.
+            ' View mode opens the file selected in the main window's list, with no dialog. A file
+            ' that ends early jumps to Z1.
+            On Error GoTo Z1
             fileimport = Main.filelist.Path + "\" & Main.filelist.Items(Main.CalfacPC.SelectedIndex)
             openflag = True
         End If
@@ -277,7 +279,7 @@ Public Class Edit_New
             data = ""
             date1 = ""
             freq = ""
-            caldate = Format(Today, "MM/dd/yy")
+            caldate = Format(Today, "MM'/'dd'/'yy")
 
             ' The first three Input calls read the model, the serial and the date, in that order.
             FileOpen(1, fileimport, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
@@ -761,8 +763,8 @@ Z2:
             freq = caldate0.Text + "/" + caldate1.Text + "/" + caldate2.Text
 
             If Me.Text = "New" Then
-                ' The "Invalid File Name" retry prompt appears only when the dialog returns OK
-                ' with an empty file name.
+                ' The "Invalid File Name" retry prompt appears when the dialog returns OK with an
+                ' empty file name, or with one that cannot be written.
                 Do
                     SaveFileDialog1.Filter = "Calibration File (*.txt)|*.txt"
                     SaveFileDialog1.FilterIndex = 1
@@ -801,7 +803,7 @@ Z2:
                                 End If
                             Next lnptr
                             FileClose(2)
-                            Exit Do
+                            If Err.Number = 0 Then Exit Do
                         End If
                     Else
                         GoTo L1
@@ -811,10 +813,11 @@ Z2:
                 ' tests for.
                 result = MsgBox("Would You Like To Add This File To The List Of Available Correction Factor Tables?", MsgBoxStyle.YesNo, "Add File?")
 
-                ' If an entry with the same name is already in the list, the user is asked before
-                ' it is overwritten. Answering No closes the form without writing the list copy.
+                ' If the file is to be added and an entry with the same name is already in the
+                ' list, the user is asked before it is overwritten. Answering No closes the form
+                ' without writing the list copy.
                 For cnt1 = 0 To Main.filelist.Items.Count - 1
-                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filename + ".txt") Then
+                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filename + ".txt") And result = 6 Then
                         result = MsgBox("File Exists, Overwrite?", MsgBoxStyle.YesNo, "Warning")
                         If result = vbNo Then
                             Call my_close()

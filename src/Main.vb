@@ -1007,7 +1007,7 @@ errrhdlr:
         yy = ""
         Timer3.Enabled = False
         res = 0
-        If InStr(1, Cal_date, "/") <> -1 Or InStr(1, Cal_date, "-") <> -1 Then
+        If InStr(1, Cal_date, "/") <> 0 Or InStr(1, Cal_date, "-") <> 0 Then
 
 
             Dim aa, secondpos As Integer
@@ -1039,12 +1039,13 @@ errrhdlr:
             End If
         End If
         Cal_date = mm + dd + yy
-        record2 = serial + Cal_date
+        record2 = Microsoft.VisualBasic.Right(serial, 6) + Cal_date
         Dim i As Integer
         Dim checksumina As Long
         checksumina = 0
-        ' The header checksum is the sum of the character codes of the serial plus the MMDDYY
-        ' date, cut to its low byte like the packet checksums. A sum of 600 keeps 600 - 512 = 88.
+        ' The header checksum is the sum of the character codes of the serial's last six
+        ' characters, as the list shows it, plus the MMDDYY date, cut to its low byte like the
+        ' packet checksums. A sum of 600 keeps 600 - 512 = 88.
         For i = 1 To Len(record2)
             checksumina = checksumina + AscW(Mid(record2, i, 1))
         Next
@@ -1054,7 +1055,7 @@ errrhdlr:
 
         ' The header is "CTD", the slot, then the serial and date. It is sent only after all five
         ' data packets, and the device answers with one checksum character, read in Timer4.
-        tableinfo = "CTD" & ChrW(tabletowrite) & serial + Cal_date
+        tableinfo = "CTD" & ChrW(tabletowrite) & record2
         ARUSBTMC.Send(tableinfo)
         ToolStripProgressBar1.Value = ToolStripProgressBar1.Value + 1
         ToolStripProgressBar1.Visible = True
@@ -1243,9 +1244,9 @@ errrhdlr:
                 bytholder(2) = AscW(Mid(datain, g + 1 + h, 1))
                 bytholder(1) = AscW(Mid(datain, g + 2 + h, 1))
                 bytholder(0) = AscW(Mid(datain, g + 3 + h, 1))
-                ' A value with any byte of 255 is not decoded and keeps the starting 1 set in
-                ' FM_PCcopy. An empty row is all 255.
-                If (bytholder(0) <> 255) And (bytholder(1) <> 255) And (bytholder(2) <> 255) And (bytholder(3) <> 255) Then
+                ' A value whose four bytes are all 255 is not decoded and keeps the starting 1 set
+                ' in FM_PCcopy. An empty row is all 255.
+                If (bytholder(0) <> 255) Or (bytholder(1) <> 255) Or (bytholder(2) <> 255) Or (bytholder(3) <> 255) Then
                     Dim tempars As Single
                     tempars = BitConverter.ToSingle(bytholder, 0)
                     datatable(g / 16, h / 4) = tempars
@@ -1253,7 +1254,7 @@ errrhdlr:
             Next
             ' After the inner loop bytholder holds the row's last value, so the row is written
             ' only if that value decoded, and empty rows are dropped.
-            If (bytholder(0) <> 255) And (bytholder(1) <> 255) And (bytholder(2) <> 255) And (bytholder(3) <> 255) Then
+            If (bytholder(0) <> 255) Or (bytholder(1) <> 255) Or (bytholder(2) <> 255) Or (bytholder(3) <> 255) Then
                 ' Frequency is written as it is, and X, Y and Z with two decimals, all
                 ' tab-separated.
                 tempstring = datatable(g / 16, 0) & Chr(9) & Format(datatable(g / 16, 1), "#0.00") & Chr(9) & Format(datatable(g / 16, 2), "#0.00") & Chr(9) & Format(datatable(g / 16, 3), "#0.00") & Chr(9) & Chr(13) & Chr(10)

@@ -39,9 +39,18 @@ Public Class DeviceJobs
     Sub RefreshListsTheFilledSlots()
         Dim m = Connect()
         PutOnDevice(2, "123456030721", Empty, "000042123120")
+        Dim used As WeakReference = Watch()
         m.refreshFM.PerformClick()
         Assert.Equal({"123456  -  03/07/21", "000042  -  12/31/20"}, m.CalFacFM.Items.Cast(Of String))
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        Assert.False(used.IsAlive, "An earlier transfer's buffer is still pinned")
     End Sub
+
+    <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+    Private Shared Function Watch() As WeakReference
+        Return New WeakReference(Table_Loader.ARUSBTMC.pBuffer)
+    End Function
 
     ''' <summary>Selects the PC table at index, presses Copy >> and waits for the lists.</summary>
     Private Sub Upload(m As Table_Loader.Main, index As Integer)
@@ -59,8 +68,8 @@ Public Class DeviceJobs
 
     <Fact>
     Sub CopyBothWaysKeepsTheTable()
-        WriteTable("CF_123456_030721.txt", "123456", "03/07/21", "FREQ X Y Z", "100 1.50 1.20 1.00", "2000 0.90 1.10 2.25")
-        WriteTable("CF_000077_010222.txt", "000077", "1/2/22", "FREQ C", "0.5 1.50", "30 2.00")
+        WriteTable("CF_123456_030721.txt", "123456", "03/07/21", "FREQ X Y Z", "100 1.50 1.20 1.00", "510 7.99 1.10 7.99", "2000 0.90 1.10 2.25")
+        WriteTable("CF_000077_010222.txt", "12000077", "1/2/22", "FREQ C", "0.5 1.50", "30 2.00")
         Dim m = Connect()
         Upload(m, 0)
         Upload(m, 1)
@@ -70,7 +79,7 @@ Public Class DeviceJobs
         Download(m, 0)
         Download(m, 1)
         Assert.Equal("Probe Model Unknown|000077|01/02/22|FREQ	X	Y	Z|0.5	1.50	1.50	1.50	|30	2.00	2.00	2.00	", String.Join("|", File.ReadAllLines(Folder & "CF_000077_010222(copy).txt")))
-        Assert.Equal("Probe Model Unknown|123456|03/07/21|FREQ	X	Y	Z|100	1.50	1.20	1.00	|2000	0.90	1.10	2.25	", String.Join("|", File.ReadAllLines(Folder & "CF_123456_030721(copy).txt")))
+        Assert.Equal("Probe Model Unknown|123456|03/07/21|FREQ	X	Y	Z|100	1.50	1.20	1.00	|510	7.99	1.10	7.99	|2000	0.90	1.10	2.25	", String.Join("|", File.ReadAllLines(Folder & "CF_123456_030721(copy).txt")))
         Assert.Equal(4, m.CalfacPC.Items.Count)
         Assert.StartsWith("000077   -    01/02/22", m.CalfacPC.Items(1))
 
@@ -116,6 +125,15 @@ Public Class DeviceJobs
         Assert.True(m.CreateNewCorrectionFactorTableToolStripMenuItem.Enabled And m.DeleteAllAvailableCorrectionFactorTablesToolStripMenuItem.Enabled)
         Upload(m, 1)
         Assert.Equal(If(message = "", {}, {message}).Append("Download Complete!"), Seen)
+    End Sub
+
+    <Fact>
+    Sub CopyOfATableDatedWithoutSeparatorsRunsToTheEnd()
+        WriteTable("CF_123456_030721.txt", "123456", "030721", "FREQ X Y Z", "100 1.50 1.20 1.00", "200 1.10 1.00 0.90")
+        Dim m = Connect()
+        Upload(m, 0)
+        Assert.Contains("Download Complete!", Seen)
+        Assert.True(m.CalfacPC.Enabled)
     End Sub
 
     <Fact>

@@ -72,6 +72,18 @@ Public Class PcJobs
         Assert.EndsWith("2	1.00	" & vbCrLf, File.ReadAllText(listed))
     End Sub
 
+    <Fact>
+    Sub CreateNewToAPlaceThatCannotBeWrittenSaysSo()
+        Dim m = Connect()
+        FileToGive = "/proc/TableLoaderSaved.txt"
+        InEditor(m.CreateNewCorrectionFactorTableToolStripMenuItem,
+                 Sub(e)
+                     Fill(e, "42", "3/7/21", "100 1.5 1.2 1", "200 0.9 1.1 2.25")
+                     e.SaveButton.PerformClick()
+                 End Sub)
+        Assert.Equal("Invalid File Name!", Seen.First())
+    End Sub
+
     <Theory>
     <InlineData("FREQ X Y Z", "100 1.50 1.20 1.00", "200 0.90 1.10 2.25", "X|100	1.50	1.20	1.00|200	0.90	1.10	2.25")>
     <InlineData("FREQ C", "100 1.50", "200 0.90", "C|100	1.50	1.50	1.50|200	0.90	0.90	0.90")>
