@@ -156,7 +156,6 @@ Module ARUSBTMC
     Dim mytag As Integer
     Public pBuffer() As Byte                                ' buffer pointer
     Public dwSize As Integer                                ' buffer size
-    Public dwBytesTransferred As Integer
     Public pLength As Integer
     Dim pinned As New List(Of GCHandle)                     ' pins held by VarPtr
     Public dwReserved As Integer                            ' reserved
@@ -176,7 +175,7 @@ Module ARUSBTMC
     ''' Here it only receives two-digit strings, so the result stays in 0..255.
     ''' </summary>
     Public Function hex2dec(ByRef number As String) As Short
-        Dim x, y As Short
+        Dim x As Short
         Dim temp As Integer
         Dim temp_str As String
 
@@ -223,9 +222,7 @@ Module ARUSBTMC
 
 
         Next x
-        y = CShort(temp)
-
-        hex2dec = y ' result 
+        hex2dec = CShort(temp)
     End Function
 
     ''' <summary>
@@ -317,11 +314,6 @@ local_error:
     Public Function Release_Handles() As Boolean
 
         On Error GoTo local_error
-        Dim temp_handle_write As Integer
-        Dim temp_handle_read As Integer
-        temp_handle_write = handle_write
-        temp_handle_read = handle_read
-
         Dim temp As Boolean
         temp = False
 

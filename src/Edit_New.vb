@@ -6,19 +6,10 @@ Public Class Edit_New
     Dim caldate2ok As Boolean
     Dim tablesok As Boolean
     Dim sizeok As Boolean
-    Dim xok As Boolean
-    Dim yok As Boolean
-    Dim zok As Boolean
-    Dim fso2 = New Object
-    Dim MaxFreqLen As Integer
-    Dim MaxMultipLen As Integer
     Public Path As String
 
     Private Sub Edit_New_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim cnt As Integer
-        MaxFreqLen = 5
-        MaxMultipLen = 4
-        cnt = 5
         For cnt = 0 To 29
             Table1.Rows.Add()
         Next cnt
@@ -267,7 +258,6 @@ Public Class Edit_New
             Dim date1 As String
             Dim start As Integer
             Dim cnt3 As Integer
-            Dim freq As String
             Dim char1 As Integer
             Dim caldate As String
             Dim word0 As String
@@ -278,7 +268,6 @@ Public Class Edit_New
             data1 = ""
             data = ""
             date1 = ""
-            freq = ""
             caldate = Format(Today, "MM'/'dd'/'yy")
 
             ' The first three Input calls read the model, the serial and the date, in that order.
@@ -307,7 +296,6 @@ Public Class Edit_New
             word2 = ""
             start = 0
             char94 = 0
-            start = 0
 
             ' The date line is split at its first and last "/" or "-". Example: "3/7/2021" gives
             ' start 2 and char94 4, so the fields become "03", "07" and "21". A line with neither

@@ -1,22 +1,15 @@
 Public Class Main
-    Dim dataready As Boolean
     Dim model As String
     Dim serial, Cal_date As String
     Dim serialnumsave, caldatesave, caldatesave2 As String
     Dim headers As String
-    Dim freq(30), X(30), Y(30), z(30), c(30) As Single
+    Dim freq(30), X(30), Y(30), z(30) As Single
     Dim bytArray(4) As Byte
-    Dim s As Single
-    Dim a, b, d As Integer
     Dim output_data(5) As String
     Dim pktnum As Integer
-    Dim databack As String
     Dim tableinfo As String
     Dim checksumout(5) As Long
-    Dim checkssumin As Long
     Dim headercheck As Long
-    Dim timercount As Single
-    Dim fso As New Object
     Dim PCstorage As String
     Dim TableStat(7) As Boolean
     Dim tabletowrite As String
@@ -447,7 +440,7 @@ errorhdlr:
     End Sub
     Sub my_refreshFM()
         Dim i As Integer
-        Dim temp, ser, caldate, caldatev, q As String
+        Dim temp, ser, caldatev, q As String
         Dim islearning As String
         islearning = ""
 
@@ -487,7 +480,6 @@ errorhdlr:
             q = AscW(Mid(islearning, 4, 1))
             ser = Mid(islearning, 5, 6)
             caldatev = Mid(islearning, 11, 6)
-            caldate = Mid(caldatev, 1, 2) & Mid(caldatev, 3, 2) & Mid(caldatev, 5, 2)
             temp = Mid(caldatev, 1, 2) & "/" & Mid(caldatev, 3, 2) & "/" & Mid(caldatev, 5, 2)
             If Mid(ser, 1, 1) <> "ÿ" Then
                 tablelist.Items.Add(ser & "  -  " & temp)
@@ -763,7 +755,7 @@ errorhdlr:
                 If TableStat(ser) Then
 
                     If ser = TableLimit Then
-                        v = MsgBox("All Table Locations Full, Please Remove A Table From The Device And Try Again.", MsgBoxStyle.OkOnly, "Warning")
+                        MsgBox("All Table Locations Full, Please Remove A Table From The Device And Try Again.", MsgBoxStyle.OkOnly, "Warning")
                         ToolStripStatusLabel1.Text = "Please Wait..."
                         Timer9.Enabled = True
                         Exit Sub
@@ -1207,9 +1199,6 @@ errrhdlr:
 
     Private Sub Timer8_Tick(sender As System.Object, e As System.EventArgs) Handles Timer8.Tick
         Dim dataholder As String
-        Dim bytholder(5) As Byte
-        Dim i As Integer
-        i = 1
         dataholder = ""
         Timer8.Enabled = False
         ARUSBTMC.Receive(dataholder)
@@ -1247,9 +1236,7 @@ errrhdlr:
                 ' A value whose four bytes are all 255 is not decoded and keeps the starting 1 set
                 ' in FM_PCcopy. An empty row is all 255.
                 If (bytholder(0) <> 255) Or (bytholder(1) <> 255) Or (bytholder(2) <> 255) Or (bytholder(3) <> 255) Then
-                    Dim tempars As Single
-                    tempars = BitConverter.ToSingle(bytholder, 0)
-                    datatable(g / 16, h / 4) = tempars
+                    datatable(g / 16, h / 4) = BitConverter.ToSingle(bytholder, 0)
                 End If
             Next
             ' After the inner loop bytholder holds the row's last value, so the row is written
