@@ -159,7 +159,6 @@ Module ARUSBTMC
     Public pLength As Integer
     Dim pinned As New List(Of GCHandle)                     ' pins held by VarPtr
     Public dwReserved As Integer                            ' reserved
-    Public Debug_Display As Boolean                         ' debug flag
 
     ''' <summary>
     ''' Converts seconds to milliseconds, so 0.005 sleeps for 5 ms and 0.05 for 50 ms.
@@ -273,8 +272,6 @@ Module ARUSBTMC
 local_error:
         MsgBox("Check Connection Error!", MsgBoxStyle.Critical, "Error")
         temp = False
-        If Debug_Display Then
-        End If
         Return temp
 
     End Function
@@ -292,22 +289,11 @@ local_error:
         handle_write = _MPUSBOpen(instance:=0, pVID_PID:=VID_PID, pEP:=EP, dwDir:=MP_WRITE, dwReserved:=dwReserved)
         handle_read = _MPUSBOpen(instance:=0, pVID_PID:=VID_PID, pEP:=EP, dwDir:=MP_READ, dwReserved:=dwReserved)
 
-        If Debug_Display Then
-            If (handle_write <> -1) Then
-            Else
-            End If
-            If (handle_read <> -1) Then
-            Else
-            End If
-        End If
-
         Return handle_write <> -1 And handle_read <> -1
 
 local_error:
         MsgBox("Get Handles Error!", MsgBoxStyle.Critical, "Error")
         temp = False
-        If Debug_Display Then
-        End If
         Return temp
     End Function
 
@@ -321,13 +307,6 @@ local_error:
         status1 = CBool(_MPUSBClose(handle_write))
         status2 = CBool(_MPUSBClose(handle_read))
 
-        If Debug_Display Then
-            If Not status1 Then
-            End If
-            If Not status2 Then
-            End If
-        End If
-
         ' True only when both closes report success.
         If (status1 And status2) Then
             Return True
@@ -338,8 +317,6 @@ local_error:
 local_error:
         MsgBox("Release Handles Error!", MsgBoxStyle.Critical, "Error")
         temp = False
-        If Debug_Display Then
-        End If
         Return temp
     End Function
 
