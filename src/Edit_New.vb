@@ -252,19 +252,19 @@ Public Class Edit_New
 
         If openflag = True Then
             Dim cnt As Integer
-            Dim data2 As String
+            Dim headers As String
             Dim data1 As String
             Dim data As String
             Dim date1 As String
-            Dim start As Integer
+            Dim firstpos As Integer
             Dim cnt3 As Integer
             Dim char1 As Integer
             Dim caldate As String
             Dim word0 As String
             Dim word1 As String
             Dim word2 As String
-            Dim char94 As Integer
-            data2 = ""
+            Dim secondpos As Integer
+            headers = ""
             data1 = ""
             data = ""
             date1 = ""
@@ -294,30 +294,30 @@ Public Class Edit_New
             word0 = ""
             word1 = ""
             word2 = ""
-            start = 0
-            char94 = 0
+            firstpos = 0
+            secondpos = 0
 
             ' The date line is split at its first and last "/" or "-". Example: "3/7/2021" gives
-            ' start 2 and char94 4, so the fields become "03", "07" and "21". A line with neither
-            ' separator leaves all three fields empty.
+            ' firstpos 2 and secondpos 4, so the fields become "03", "07" and "21". A line with
+            ' neither separator leaves all three fields empty.
             If (InStr(1, date1, "/") > 0) Or (InStr(1, date1, "-") > 0) Then
                 For cnt3 = 1 To Len(date1)
-                    If ((Mid(date1, cnt3, 1) = "/" Or Mid(date1, cnt3, 1) = "-") And start <> 0) Then
-                        char94 = cnt3
+                    If ((Mid(date1, cnt3, 1) = "/" Or Mid(date1, cnt3, 1) = "-") And firstpos <> 0) Then
+                        secondpos = cnt3
                     End If
-                    If ((Mid(date1, cnt3, 1) = "/" Or Mid(date1, cnt3, 1) = "-") And start = 0) Then
-                        start = cnt3
+                    If ((Mid(date1, cnt3, 1) = "/" Or Mid(date1, cnt3, 1) = "-") And firstpos = 0) Then
+                        firstpos = cnt3
                     End If
                 Next cnt3
-                word0 = Mid(date1, 1, start - 1)
+                word0 = Mid(date1, 1, firstpos - 1)
                 If Len(word0) < 2 Then
                     word0 = "0" + word0
                 End If
-                word1 = Mid(date1, start + 1, char94 - start - 1)
+                word1 = Mid(date1, firstpos + 1, secondpos - firstpos - 1)
                 If Len(word1) < 2 Then
                     word1 = "0" + word1
                 End If
-                word2 = Mid(date1, char94 + 1, Len(date1))
+                word2 = Mid(date1, secondpos + 1, Len(date1))
                 If Len(word2) < 2 Then
                     word2 = "0" + word2
                 ElseIf Len(word2) = 4 Then
@@ -330,14 +330,14 @@ Public Class Edit_New
             caldate1.Text = word1
             caldate2.Text = word2
 
-            Input(1, data2)
+            Input(1, headers)
             ' From here any read or conversion failure jumps to Z1. Z1 clears the form in New mode
             ' and closes it in the other modes.
             On Error GoTo Z1
             ' The fourth line sets the table type. "FREQ", tab, "X" is exactly six characters.
             ' "FREQ", tab, "C", or a bare "FREQ" plus tab, means composite. Any other header
             ' closes the file and returns with only the model, serial and date filled in.
-            If Microsoft.VisualBasic.Left(data2, 6) = "FREQ" + Chr(9) + "X" Then
+            If Microsoft.VisualBasic.Left(headers, 6) = "FREQ" + Chr(9) + "X" Then
                 StandardView.Checked = True
                 Call my_standardview()
                 Composite.Visible = False
@@ -382,7 +382,7 @@ Public Class Edit_New
                     cnt = cnt + 1
                 End While
                 FileClose(1)
-            ElseIf Microsoft.VisualBasic.Left(data2, 6) = "FREQ" + Chr(9) + "C" Or data2 = "FREQ" + Chr(9) Then
+            ElseIf Microsoft.VisualBasic.Left(headers, 6) = "FREQ" + Chr(9) + "C" Or headers = "FREQ" + Chr(9) Then
                 Composite.Checked = True
                 Call my_composite()
                 Composite.Visible = True
@@ -687,8 +687,8 @@ Z2:
         Dim lastline As Integer
         Dim cycles As Integer
         Dim temp() As Single = New Single(4) {}
-        Dim filename As String
-        Dim freq As String
+        Dim filedate As String
+        Dim caldate As String
         Dim result As Single
 
         If Verification() = True Then
@@ -744,11 +744,11 @@ Z2:
                 End If
             End If
 
-            ' filename is the date without separators, so "03", "07" and "21" give "030721". freq
-            ' holds "03/07/21" for the file's third line. The list copy is named "CF_" + serial +
-            ' "_" + filename + ".txt".
-            filename = caldate0.Text + caldate1.Text + caldate2.Text
-            freq = caldate0.Text + "/" + caldate1.Text + "/" + caldate2.Text
+            ' filedate is the date without separators, so "03", "07" and "21" give "030721".
+            ' caldate holds "03/07/21" for the file's third line. The list copy is named "CF_" +
+            ' serial + "_" + filedate + ".txt".
+            filedate = caldate0.Text + caldate1.Text + caldate2.Text
+            caldate = caldate0.Text + "/" + caldate1.Text + "/" + caldate2.Text
 
             If Me.Text = "New" Then
                 ' The "Invalid File Name" retry prompt appears when the dialog returns OK with an
@@ -767,7 +767,7 @@ Z2:
                             FileOpen(2, SaveFileDialog1.FileName, OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
                             Print(2, model.Text + Chr(13) + Chr(10))
                             Print(2, serial.Text + Chr(13) + Chr(10))
-                            Print(2, freq + Chr(13) + Chr(10))
+                            Print(2, caldate + Chr(13) + Chr(10))
                             If StandardView.Checked = True Then
                                 ' This header must match what Import tests for, "FREQ", tab, "X"
                                 ' or "FREQ", tab, "C", or the file cannot be read back.
@@ -805,7 +805,7 @@ Z2:
                 ' list, the user is asked before it is overwritten. Answering No closes the form
                 ' without writing the list copy.
                 For cnt1 = 0 To Main.filelist.Items.Count - 1
-                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filename + ".txt") And result = 6 Then
+                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filedate + ".txt") And result = 6 Then
                         result = MsgBox("File Exists, Overwrite?", MsgBoxStyle.YesNo, "Warning")
                         If result = vbNo Then
                             Call my_close()
@@ -818,7 +818,7 @@ Z2:
                 ' (Yes) unless the overwrite prompt gets No.
                 result = 6
                 For cnt1 = 0 To Main.filelist.Items.Count - 1
-                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filename + ".txt") Then
+                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filedate + ".txt") Then
                         result = MsgBox("File Exists, Overwrite?", MsgBoxStyle.YesNo, "Warning")
                         If result = vbNo Then
 
@@ -835,10 +835,10 @@ L1:
             If result = 6 Then
                 ' OpenMode.Output replaces an existing file of this name. The overwrite question
                 ' was asked above.
-                FileOpen(3, Main.filelist.Path + "\" + "CF_" + serial.Text + "_" + filename + ".txt", OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
+                FileOpen(3, Main.filelist.Path + "\" + "CF_" + serial.Text + "_" + filedate + ".txt", OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
                 Print(3, model.Text + Chr(13) + Chr(10))
                 Print(3, serial.Text + Chr(13) + Chr(10))
-                Print(3, freq + Chr(13) + Chr(10))
+                Print(3, caldate + Chr(13) + Chr(10))
                 If StandardView.Checked = True Then
                     Print(3, "FREQ" + Chr(9) + "X" + Chr(9) + "Y" + Chr(9) + "Z" + Chr(13) + Chr(10))
                 Else

@@ -209,9 +209,9 @@ Public Class Main
         CalfacPC.Items.Clear()
         CalFacFM.Items.Clear()
         Dim i As Integer
-        Dim ser, temp, cald As String
+        Dim mm, dd, cald As String
         Dim t, t2 As Integer
-        Dim listicle As String
+        Dim filepath As String
         Dim pc_calfac As String
         Dim pc_calfacdate As String
         Dim tempdateholder As String
@@ -222,8 +222,8 @@ Public Class Main
         ' second is the serial (only its last 6 characters are kept), and the third is the
         ' calibration date.
         For i = 0 To filelist.Items.Count() - 1
-            listicle = filelist.Path & "\" & filelist.Items.Item(i)
-            FileOpen(1, listicle, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
+            filepath = filelist.Path & "\" & filelist.Items.Item(i)
+            FileOpen(1, filepath, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
             Input(1, tempdateholder)
             Input(1, pc_calfac)
             If Len(pc_calfac) > 6 Then
@@ -250,13 +250,13 @@ Public Class Main
             If cald = "File Error" Then
                 CalfacPC.Items.Add(cald)
             Else
-                ser = Mid(pc_calfacdate, 1, t - 1)
-                If Len(ser) < 2 Then
-                    ser = "0" + ser
+                mm = Mid(pc_calfacdate, 1, t - 1)
+                If Len(mm) < 2 Then
+                    mm = "0" + mm
                 End If
-                temp = Mid(pc_calfacdate, t + 1, t2 - t - 1)
-                If Len(temp) < 2 Then
-                    temp = "0" + temp
+                dd = Mid(pc_calfacdate, t + 1, t2 - t - 1)
+                If Len(dd) < 2 Then
+                    dd = "0" + dd
                 End If
                 cald = Mid(pc_calfacdate, t2 + 1, Len(pc_calfacdate))
                 If Len(cald) < 2 Then
@@ -264,10 +264,10 @@ Public Class Main
                 ElseIf Len(cald) = 4 Then
                     cald = Microsoft.VisualBasic.Right(cald, 2)
                 End If
-                pc_calfacdate = ser + "/" + temp + "/" + cald
+                pc_calfacdate = mm + "/" + dd + "/" + cald
                 ' The serial is followed by spaces here because PC_FMcopy reads the serial as the
                 ' text before the first space.
-                cald = pc_calfac + "   -    " + pc_calfacdate + "    -    (" + FileDateTime(listicle) + ")"
+                cald = pc_calfac + "   -    " + pc_calfacdate + "    -    (" + FileDateTime(filepath) + ")"
                 CalfacPC.Items.Add(cald)
             End If
         Next
@@ -288,7 +288,7 @@ Public Class Main
             my_refreshFM()
         End If
         Exit Sub
-' When connected, a read error deletes the file being read (listicle) and restarts the whole
+' When connected, a read error deletes the file being read (filepath) and restarts the whole
 ' refresh through Timer9.
 errorhdlr:
         Err.Clear()
@@ -296,7 +296,7 @@ errorhdlr:
         If ConnectionStat = "Connected" Then
             MsgBox("Invalid File Format", MsgBoxStyle.Critical, "Error")
             FileClose(1)
-            System.IO.File.Delete(listicle)
+            System.IO.File.Delete(filepath)
             ToolStripStatusLabel1.Text = "Please Wait..."
             Timer9.Enabled = True
         End If
@@ -441,8 +441,8 @@ errorhdlr:
     Sub my_refreshFM()
         Dim i As Integer
         Dim temp, ser, caldatev, q As String
-        Dim islearning As String
-        islearning = ""
+        Dim reply As String
+        reply = ""
 
         ConnStat.Text = ConnectionStat
         If ConnectionStat <> "Connected" Then
@@ -476,10 +476,10 @@ errorhdlr:
         For i = 1 To TableLimit
             ARUSBTMC.Send("CTD" + ChrW(i) + "?" + "\r")
             ARUSBTMC.Delay(0.05)
-            ARUSBTMC.Receive(islearning)
-            q = AscW(Mid(islearning, 4, 1))
-            ser = Mid(islearning, 5, 6)
-            caldatev = Mid(islearning, 11, 6)
+            ARUSBTMC.Receive(reply)
+            q = AscW(Mid(reply, 4, 1))
+            ser = Mid(reply, 5, 6)
+            caldatev = Mid(reply, 11, 6)
             temp = Mid(caldatev, 1, 2) & "/" & Mid(caldatev, 3, 2) & "/" & Mid(caldatev, 5, 2)
             If Mid(ser, 1, 1) <> "ÿ" Then
                 tablelist.Items.Add(ser & "  -  " & temp)
@@ -558,7 +558,7 @@ errorhdlr:
         End If
     End Sub
     Private Sub removeFM_Click(sender As System.Object, e As System.EventArgs) Handles removeFM.Click
-        Dim ser As Integer
+        Dim slot As Integer
         If ARUSBTMC.Check_Connection() Then
             ConnStat.Text = ConnectionStat
             If ConnectionStat <> "Connected" Then
@@ -594,17 +594,17 @@ errorhdlr:
             FM_PCcopy.Enabled = False
             If MsgBox("Are You Sure You Want To Delete This Table?", MsgBoxStyle.YesNo, "Delete Table") = MsgBoxResult.Yes Then
                 tabletowrite = ""
-                ser = 0
+                slot = 0
                 ' Searches tablelist for the selected device entry, and the matching index is the
                 ' slot. Reaching the last index without a match shows "Table Not Found".
                 Do While tabletowrite = ""
-                    If tablelist.Items.Item(ser) = CalFacFM.Text Then
-                        tabletowrite = ser
-                    ElseIf ser >= tablelist.Items.Count - 1 Then
+                    If tablelist.Items.Item(slot) = CalFacFM.Text Then
+                        tabletowrite = slot
+                    ElseIf slot >= tablelist.Items.Count - 1 Then
                         MsgBox("Table Not Found", MsgBoxStyle.Critical, "Error")
                         Exit Sub
                     End If
-                    ser = ser + 1
+                    slot = slot + 1
                 Loop
                 ARUSBTMC.Send("CTD" + ChrW(tabletowrite) + "ÿÿÿÿÿÿÿÿÿÿÿÿ")
             End If
@@ -675,9 +675,9 @@ errorhdlr:
         ' Uploads the selected PC file to a device slot. It picks a slot, parses the file and
         ' builds five packets with their checksums, then hands off to Timer1.
         Dim datasave As String
-        Dim j, u, v, w, sernum, a As Integer
+        Dim j, u, v, w, fmserialend, a As Integer
         Dim ser As Short
-        Dim record As String
+        Dim filepath As String
         Dim bytes() As Byte
         datasave = ""
         If ARUSBTMC.Check_Connection() Then
@@ -720,11 +720,11 @@ errorhdlr:
             tabletowrite = ""
             ser = 0
             j = 0
-            Dim filenameext, avail2 As String
-            Dim extensionlength As Integer
-            extensionlength = InStr(1, CalfacPC.Text, " ")
+            Dim pcserial, fmserial As String
+            Dim pcserialend As Integer
+            pcserialend = InStr(1, CalfacPC.Text, " ")
 
-            filenameext = Mid(CalfacPC.Text, 1, extensionlength - 1)
+            pcserial = Mid(CalfacPC.Text, 1, pcserialend - 1)
 
             ' If a device entry has the same serial, the user chooses overwrite or cancel, and
             ' overwrite takes position j + 1 as the slot. tablelist entry j + 1 is slot j + 1.
@@ -732,9 +732,9 @@ errorhdlr:
 
 
                 If tablelist.Items.Item(j + 1) <> "" Then
-                    sernum = InStr(1, tablelist.Items.Item(j + 1), " ")
-                    avail2 = Mid(tablelist.Items.Item(j + 1), 1, sernum - 1)
-                    If filenameext = avail2 Then
+                    fmserialend = InStr(1, tablelist.Items.Item(j + 1), " ")
+                    fmserial = Mid(tablelist.Items.Item(j + 1), 1, fmserialend - 1)
+                    If pcserial = fmserial Then
 
                         If MsgBox("Table Exists, Overwrite?", MsgBoxStyle.YesNo, "Warning") = MsgBoxResult.No Then
                             ToolStripStatusLabel1.Text = "Please Wait..."
@@ -784,16 +784,16 @@ errorhdlr:
                 freq(ser) = 0
             Next
 
-            record = ""
+            filepath = ""
             ' Because CalfacPC indices match filelist indices, the selected row gives the file
             ' path.
             For ser = 0 To CalfacPC.Items.Count - 1
                 If CalfacPC.GetSelected(ser) = True Then
-                    record = filelist.Path & "\" & filelist.Items.Item(ser)
+                    filepath = filelist.Path & "\" & filelist.Items.Item(ser)
                 End If
             Next
             'grab file to open here>>>>>
-            FileOpen(1, record, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
+            FileOpen(1, filepath, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
 
 
             ' The file holds a model line, serial, calibration date and column header, then up to
@@ -962,17 +962,17 @@ errrhdlr:
     End Sub
     Private Sub Timer2_Tick(sender As System.Object, e As System.EventArgs) Handles Timer2.Tick
         Dim w As Integer
-        Dim i As String
-        i = ""
+        Dim reply As String
+        reply = ""
         w = 0
         Timer2.Enabled = False
-        ARUSBTMC.Receive(i)
+        ARUSBTMC.Receive(reply)
         ' When the expected checksum is 0, the reply character is not decoded and the check passes
         ' as 0.
         If checksumout(pktnum) = 0 Then
             w = 0
         Else
-            w = AscW(i)
+            w = AscW(reply)
         End If
         ' A mismatch is only reported, and the remaining packets are still sent.
         If w <> checksumout(pktnum) Then
@@ -991,35 +991,35 @@ errrhdlr:
     End Sub
     Private Sub Timer3_Tick(sender As System.Object, e As System.EventArgs) Handles Timer3.Tick
         headercheck = 0
-        Dim res As Integer
+        Dim firstpos As Integer
         Dim record2, mm, dd, yy As String
         Dim chkbytes() As Byte
         mm = ""
         dd = ""
         yy = ""
         Timer3.Enabled = False
-        res = 0
+        firstpos = 0
         If InStr(1, Cal_date, "/") <> 0 Or InStr(1, Cal_date, "-") <> 0 Then
 
 
             Dim aa, secondpos As Integer
 
-            ' Converts the calibration date to MMDDYY, with "/" or "-" as separator. res ends as
-            ' the first separator and secondpos as the last. One-digit parts are padded and a
+            ' Converts the calibration date to MMDDYY, with "/" or "-" as separator. firstpos ends
+            ' as the first separator and secondpos as the last. One-digit parts are padded and a
             ' four-digit year keeps its last two digits, so "3/5/2021" becomes "030521".
             For aa = 1 To Len(Cal_date)
-                If ((Mid(Cal_date, aa, 1) = "/") Or (Mid(Cal_date, aa, 1) = "-")) And res <> 0 Then
+                If ((Mid(Cal_date, aa, 1) = "/") Or (Mid(Cal_date, aa, 1) = "-")) And firstpos <> 0 Then
                     secondpos = aa
                 End If
-                If ((Mid(Cal_date, aa, 1) = "/") Or (Mid(Cal_date, aa, 1) = "-")) And res = 0 Then
-                    res = aa
+                If ((Mid(Cal_date, aa, 1) = "/") Or (Mid(Cal_date, aa, 1) = "-")) And firstpos = 0 Then
+                    firstpos = aa
                 End If
             Next
-            mm = Mid(Cal_date, 1, res - 1)
+            mm = Mid(Cal_date, 1, firstpos - 1)
             If Len(mm) < 2 Then
                 mm = "0" + mm
             End If
-            dd = Mid(Cal_date, res + 1, secondpos - res - 1)
+            dd = Mid(Cal_date, firstpos + 1, secondpos - firstpos - 1)
             If Len(dd) < 2 Then
                 dd = "0" + dd
             End If
@@ -1252,11 +1252,11 @@ errrhdlr:
     End Sub
     Public Sub transferdata()
         Dim iter As Short
-        Dim re As String
+        Dim filepath As String
         ' Output mode replaces any file of this name, and the overwrite question was already asked
         ' in Timer6.
-        re = PCstorage & "\CF_" & serialnumsave & "_" & caldatesave & "(copy).txt"
-        FileOpen(3, re, OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
+        filepath = PCstorage & "\CF_" & serialnumsave & "_" & caldatesave & "(copy).txt"
+        FileOpen(3, filepath, OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
         For iter = 0 To Datatosave.Items.Count() - 1
             ' Print adds no line break, so line ends come from the CRLF already on each item.
             If (Datatosave.Items.Item(iter) <> "0"c) And (Datatosave.Items.Item(iter) <> "") Then
