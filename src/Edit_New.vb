@@ -431,11 +431,11 @@ Public Class Edit_New
 
 Z1:
         If Me.Text = "New" Then
-            MsgBox("Invalid Data Format! Cannot Import file", 0, "Error")
+            MsgBox("Invalid Data Format! Cannot Import file", MsgBoxStyle.OkOnly, "Error")
             FileClose(1)
             Call my_clear()
         Else
-            MsgBox("Invalid Data Format! Cannot Open file", 0, "Error")
+            MsgBox("Invalid Data Format! Cannot Open file", MsgBoxStyle.OkOnly, "Error")
             FileClose(1)
             Call my_close()
         End If
@@ -501,7 +501,7 @@ Z1:
             ' Example: "15" becomes "12", "0" becomes "01" and "7" becomes "07". The year is only
             ' padded.
             If CInt(caldate0.Text) > 12 Then
-                caldate0.Text = CStr(12)
+                caldate0.Text = "12"
             ElseIf CInt(caldate0.Text) < 1 Then
                 caldate0.Text = "01"
             ElseIf CInt(caldate0.Text) < 10 And Len(caldate0.Text) <> 2 Then
@@ -517,7 +517,7 @@ Z1:
         'caldate1
         If caldate1.Text <> "" Then
             If CInt(caldate1.Text) > 31 Then
-                caldate1.Text = CStr(31)
+                caldate1.Text = "31"
             ElseIf CInt(caldate1.Text) < 1 Then
                 caldate1.Text = "01"
             ElseIf CInt(caldate1.Text) < 10 And Len(caldate1.Text) <> 2 Then
@@ -560,27 +560,27 @@ Z1:
             For cnt = 0 To lastline
                 If StandardView.Checked = True Then
                     If CStr(Table1.Rows(cnt).Cells(0).Value) = "" Or CStr(Table1.Rows(cnt).Cells(1).Value) = "" Or CStr(Table1.Rows(cnt).Cells(2).Value) = "" Or CStr(Table1.Rows(cnt).Cells(3).Value) = "" Then
-                        MsgBox("There Incomplete/Blank Lines.", 0, "Abort Save")
+                        MsgBox("There Incomplete/Blank Lines.", MsgBoxStyle.OkOnly, "Abort Save")
                         tablesok = False
                         Table1.Rows(cnt).Cells(0).Selected = True
                         Exit For
                     ElseIf CSng(Table1.Rows(cnt).Cells(0).Value) > 60000 Or CSng(Table1.Rows(cnt).Cells(0).Value) < 0.004 Then
-                        MsgBox("The Frequency: " & Table1.Rows(cnt).Cells(0).Value & " Is Out Of Range.", 0, "Abort Save")
+                        MsgBox("The Frequency: " & Table1.Rows(cnt).Cells(0).Value & " Is Out Of Range.", MsgBoxStyle.OkOnly, "Abort Save")
                         Table1.Rows(cnt).Cells(0).Selected = True
                         tablesok = False
                         Exit For
                     ElseIf CSng(Table1.Rows(cnt).Cells(1).Value) < 0.1 Or CSng(Table1.Rows(cnt).Cells(1).Value) > 9.99 Then
-                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(1).Value & " Is Out Of Range.", 0, "Abort Save")
+                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(1).Value & " Is Out Of Range.", MsgBoxStyle.OkOnly, "Abort Save")
                         Table1.Rows(cnt).Cells(1).Selected = True
                         tablesok = False
                         Exit For
                     ElseIf CSng(Table1.Rows(cnt).Cells(2).Value) < 0.1 Or CSng(Table1.Rows(cnt).Cells(2).Value) > 9.99 Then
-                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(2).Value & " Is Out Of Range.", 0, "Abort Save")
+                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(2).Value & " Is Out Of Range.", MsgBoxStyle.OkOnly, "Abort Save")
                         Table1.Rows(cnt).Cells(2).Selected = True
                         tablesok = False
                         Exit For
                     ElseIf CSng(Table1.Rows(cnt).Cells(3).Value) < 0.1 Or CSng(Table1.Rows(cnt).Cells(3).Value) > 9.99 Then
-                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(3).Value & " Is out Of Range.", 0, "Abort Save")
+                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(3).Value & " Is out Of Range.", MsgBoxStyle.OkOnly, "Abort Save")
                         Table1.Rows(cnt).Cells(3).Selected = True
                         tablesok = False
                         Exit For
@@ -591,18 +591,18 @@ Z1:
                 Else
                     ' Composite mode checks only the frequency and the C column.
                     If CStr(Table1.Rows(cnt).Cells(0).Value) = "" Or CStr(Table1.Rows(cnt).Cells(1).Value) = "" Then
-                        MsgBox("Incomplete/Blank Entries.", 0, "Abort Save")
+                        MsgBox("Incomplete/Blank Entries.", MsgBoxStyle.OkOnly, "Abort Save")
                         tablesok = False
                         Table1.Rows(cnt).Cells(0).Selected = True
                         Exit For
                     ElseIf CSng(Table1.Rows(cnt).Cells(0).Value) > 60000 Or CSng(Table1.Rows(cnt).Cells(0).Value) < 0.004 Then
-                        MsgBox("The Frequency: " & Table1.Rows(cnt).Cells(0).Value & " Is Out Of Range.", 0, "Abort Save")
+                        MsgBox("The Frequency: " & Table1.Rows(cnt).Cells(0).Value & " Is Out Of Range.", MsgBoxStyle.OkOnly, "Abort Save")
                         Table1.Rows(cnt).Cells(0).Selected = True
                         tablesok = False
                         Exit For
 
                     ElseIf CSng(Table1.Rows(cnt).Cells(1).Value) < 0.1 Or CSng(Table1.Rows(cnt).Cells(1).Value) > 9.99 Then
-                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(1).Value & " Is Out Of Range.", 0, "Abort Save")
+                        MsgBox("The Multiplier: " & Table1.Rows(cnt).Cells(1).Value & " Is Out Of Range.", MsgBoxStyle.OkOnly, "Abort Save")
                         Table1.Rows(cnt).Cells(1).Selected = True
                         tablesok = False
                         Exit For
@@ -613,17 +613,17 @@ Z1:
             Next cnt
 
         Else
-            MsgBox("No Data To Save, No Action Taken", 0, "Error")
+            MsgBox("No Data To Save, No Action Taken", MsgBoxStyle.OkOnly, "Error")
             tablesok = False
         End If
 
 L1:
         If serialok = False Then
-            MsgBox("Invalid Serial Number", 0, "Error")
+            MsgBox("Invalid Serial Number", MsgBoxStyle.OkOnly, "Error")
             serial.Focus()
             Result = False
         ElseIf caldate0ok = False Or caldate1ok = False Or caldate2ok = False Then
-            MsgBox("Invalid Calibration Date", 0, "Error")
+            MsgBox("Invalid Calibration Date", MsgBoxStyle.OkOnly, "Error")
             caldate0.Focus()
             Result = False
         ElseIf tablesok = False Then
@@ -634,7 +634,7 @@ L1:
             Result = True
         End If
         If Result = False And Me.Text = "Add File" Then
-            MsgBox("This File Cannot Be Added: There Are Invalid Entries.", 0, "Error")
+            MsgBox("This File Cannot Be Added: There Are Invalid Entries.", MsgBoxStyle.OkOnly, "Error")
             Call my_close()
         End If
         Verification = Result
@@ -642,7 +642,7 @@ L1:
 ' Z2 is reached when a CLng, CInt or CSng conversion above fails. New mode keeps the form open so
 ' the entries can be corrected, and the other modes close it.
 Z2:
-        MsgBox("Invalid File Format", 16, "Error")
+        MsgBox("Invalid File Format", MsgBoxStyle.Critical, "Error")
         Result = False
         If Me.Text = "New" Then
             Verification = Result
@@ -689,7 +689,7 @@ Z2:
         Dim temp() As Single = New Single(4) {}
         Dim filedate As String
         Dim caldate As String
-        Dim result As Single
+        Dim result As MsgBoxResult
 
         If Verification() = True Then
             For line = 0 To 29
@@ -736,10 +736,10 @@ Z2:
                 End While
             Else
                 If line = 1 Then
-                    MsgBox("More Then One Frequency Required, Table Not Saved", 0, "Error")
+                    MsgBox("More Then One Frequency Required, Table Not Saved", MsgBoxStyle.OkOnly, "Error")
                     Exit Sub
                 Else
-                    MsgBox("No Data To Save, No Action Taken", 0, "Error")
+                    MsgBox("No Data To Save, No Action Taken", MsgBoxStyle.OkOnly, "Error")
                     Exit Sub
                 End If
             End If
@@ -761,7 +761,7 @@ Z2:
                     On Error Resume Next
                     ' New mode first writes the table where the user chooses, and may then write a
                     ' second copy into Main.filelist.Path at L1. Cancelling the dialog jumps to L1
-                    ' with result still 0, so no copy is written and the form closes.
+                    ' with no result, so no copy is written and the form closes.
                     If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                         If SaveFileDialog1.FileName <> "" Then
                             FileOpen(2, SaveFileDialog1.FileName, OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
@@ -797,15 +797,13 @@ Z2:
                         GoTo L1
                     End If
                 Loop While MsgBox("Invalid File Name!", MsgBoxStyle.RetryCancel, "File Name Error") = MsgBoxResult.Retry
-                ' result holds the answer as a number, and 6 is the Yes value that the write at L1
-                ' tests for.
                 result = MsgBox("Would You Like To Add This File To The List Of Available Correction Factor Tables?", MsgBoxStyle.YesNo, "Add File?")
 
                 ' If the file is to be added and an entry with the same name is already in the
                 ' list, the user is asked before it is overwritten. Answering No closes the form
                 ' without writing the list copy.
                 For cnt1 = 0 To Main.filelist.Items.Count - 1
-                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filedate + ".txt") And result = 6 Then
+                    If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filedate + ".txt") And result = vbYes Then
                         result = MsgBox("File Exists, Overwrite?", MsgBoxStyle.YesNo, "Warning")
                         If result = vbNo Then
                             Call my_close()
@@ -814,9 +812,9 @@ Z2:
                     End If
                 Next cnt1
             Else
-                ' In the other modes the copy goes straight to the list folder. result stays 6
-                ' (Yes) unless the overwrite prompt gets No.
-                result = 6
+                ' In the other modes the copy goes straight to the list folder. result stays Yes
+                ' unless the overwrite prompt gets No.
+                result = vbYes
                 For cnt1 = 0 To Main.filelist.Items.Count - 1
                     If Main.filelist.Items(cnt1) = ("CF_" + serial.Text + "_" + filedate + ".txt") Then
                         result = MsgBox("File Exists, Overwrite?", MsgBoxStyle.YesNo, "Warning")
@@ -826,13 +824,13 @@ Z2:
                             Exit Sub
                         End If
                     Else
-                        result = 6
+                        result = vbYes
                     End If
                 Next cnt1
             End If
 
 L1:
-            If result = 6 Then
+            If result = vbYes Then
                 ' OpenMode.Output replaces an existing file of this name. The overwrite question
                 ' was asked above.
                 FileOpen(3, Main.filelist.Path + "\" + "CF_" + serial.Text + "_" + filedate + ".txt", OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
@@ -905,7 +903,7 @@ L1:
         caldate0ok = False
         If caldate0.Text <> "" Then
             If CInt(caldate0.Text) > 12 Then
-                caldate0.Text = CStr(12)
+                caldate0.Text = "12"
             ElseIf CInt(caldate0.Text) < 1 Then
                 caldate0.Text = "01"
             ElseIf CInt(caldate0.Text) < 10 And Len(caldate0.Text) <> 2 Then
